@@ -3,6 +3,8 @@
 '   subwcrev.exe WorkingCopyFolder TemplateFile OutputFile
 Module Program
 
+    Const TimeFormat = "yyyy/MM/dd HH:mm:ss"
+
     Function Main(args() As String) As Integer
         Dim info = Svn("svn", "info --xml -R", args(0))
         If info Is Nothing Then Return 1
@@ -17,7 +19,7 @@ Module Program
         Dim range = Split(version.Trim().TrimEnd("M"c, "S"c, "P"c), ":")
         Dim values As New Dictionary(Of String, String) From {
             {"WCREV", last.@revision}, {"WCDATE", LocalTime(last.<date>.Value)},
-            {"WCNOW", Now.ToString("yyyy/MM/dd HH:mm:ss")}, {"WCRANGE", range.First() & ":" & range.Last()},
+            {"WCNOW", Now.ToString(TimeFormat)}, {"WCRANGE", range.First() & ":" & range.Last()},
             {"WCURL", folder.<url>.Value}, {"WCLOCKDATE", LocalTime(lock?.<created>.Value)},
             {"WCLOCKOWNER", lock?.<owner>.Value}, {"WCLOCKCOMMENT", lock?.<comment>.Value}}
         Dim flags As New Dictionary(Of String, Boolean) From {
@@ -45,6 +47,6 @@ Module Program
 
     Function LocalTime(svnDate As String) As String
         If svnDate Is Nothing Then Return ""
-        Return Date.Parse(svnDate, Nothing, Globalization.DateTimeStyles.RoundtripKind).ToLocalTime().ToString("yyyy/MM/dd HH:mm:ss")
+        Return Date.Parse(svnDate, Nothing, Globalization.DateTimeStyles.RoundtripKind).ToLocalTime().ToString(TimeFormat)
     End Function
 End Module
