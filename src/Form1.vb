@@ -131,6 +131,8 @@ Public Class Form1
                 End If
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
+                ' no new output: drop the older one so that it is not shown as current
+                File.Delete(strTemplateFile)
             End Try
 
         End If
