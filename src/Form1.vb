@@ -88,11 +88,10 @@ Public Class Form1
     ''' </summary>
     Private Sub SvnGetlatestRev(ByRef aRevData() As String)
         ' place subwcrev.exe in the build folder ( $(ProjectDir) ) so that it will run as a pre-build command in VS2008
-        Dim strOutput As String = ""
         ' Both files sit beside the exe; without a debugger nothing is generated and the
         ' svnrev.txt left by an earlier debug run is read.
         Dim strInput As String = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "svntemplate.txt")
-        Dim strTemplateFile As String = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "svnrev.txt")
+        Dim strOutput As String = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "svnrev.txt")
 
         ' get svn revision
         ' run in "build" folder: subwcrev.exe "%build%\..\.." "%build%\svntemplate.txt" %build%\svnrev.txt
@@ -115,7 +114,7 @@ Public Class Form1
                 With MyProcess.StartInfo
                     .UseShellExecute = True
                     .FileName = "subwcrev.exe"      ' assume it is in the system path environment variable - it is included with tortoisesvn
-                    .Arguments = """" & strWorkingDirectory & """ """ & strInput & """ """ & strTemplateFile & """"
+                    .Arguments = """" & strWorkingDirectory & """ """ & strInput & """ """ & strOutput & """"
                     ' This later assignment is the one in effect; it must be False for
                     ' RedirectStandardOutput to work.
                     .UseShellExecute = False
@@ -132,7 +131,7 @@ Public Class Form1
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
                 ' no new output: drop the older one so that it is not shown as current
-                File.Delete(strTemplateFile)
+                File.Delete(strOutput)
             End Try
 
         End If
@@ -140,7 +139,7 @@ Public Class Form1
         ' read in svnrev.txt and store in array
         Dim strRevData As String = ""
         Try
-            Dim strFileReader As New System.IO.StreamReader(strTemplateFile)
+            Dim strFileReader As New System.IO.StreamReader(strOutput)
             strRevData = strFileReader.ReadToEnd()
             strFileReader.Close()
             aRevData = Split(strRevData, vbCrLf)
