@@ -8,7 +8,6 @@ Public Class Form1
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' get svn revision values using subwcrev.exe and write to output file
-        Dim RevData() As String
         Dim MyProductVersion As String
         Dim MyItems() As String
         Dim MyHeadings() As String
@@ -56,7 +55,6 @@ Public Class Form1
 
     Private Sub SvnCreateTemplate(ByVal strTemplateFile As String)
         Dim wStrm As IO.StreamWriter
-        Dim bDebug As Boolean = False
         Dim strRevTemplate As String = "$WCREV$" + vbCrLf + _
             "$WCDATE$" + vbCrLf + _
             "$WCNOW$" + vbCrLf + _
